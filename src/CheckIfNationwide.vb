@@ -29,14 +29,14 @@ Public Class CheckIfNationwide
     ''' the stack, so the last file found is on top.
     ''' </summary>
     Public Sub IsNationwide(ByVal worker As BackgroundWorker, ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Dim state As New CheckNWState
-
         worker.WorkerReportsProgress = True
 
         ' Cleared so that a second run on the same instance returns only this run's files.
         jList.Clear()
 
         For Each _file As String In SourceFile
+            ' One state per file: ReportProgress hands it on asynchronously.
+            Dim state As New CheckNWState
             Dim sFound As Boolean = False
             If _file.ToLower.EndsWith(".csv") Then
                 Dim ofxTransactions As New List(Of String)

@@ -50,7 +50,7 @@ Public Class Form1
 
                 My.Settings.MonPath = FolderBrowserDialog1.SelectedPath
                 FileSystemWatcher1.Path = FolderBrowserDialog1.SelectedPath
-                Dim pthX() As String = FolderBrowserDialog1.SelectedPath.Split("\")
+                Dim pthX() As String = FolderBrowserDialog1.SelectedPath.Split(Path.DirectorySeparatorChar)
                 LinkLabel1.Text = pthX(0) & "\" & pthX(1) & If(pthX(1) = pthX.Last, "", "\ .... \" & pthX.Last)
 
                 Dim flst As New ParallelFileList(FolderBrowserDialog1.SelectedPath)
@@ -81,7 +81,7 @@ Public Class Form1
             If fly.EndsWith(".csv") Then
 
                 Dim pRow As DataRow = StatusGrid.Tables(0).NewRow
-                pRow(0) = fly.Split("\").Last
+                pRow(0) = fly.Split(Path.DirectorySeparatorChar).Last
                 pRow(1) = FileDateTime(fly)
                 pRow(2) = "Checking CSV file .... "
                 StatusGrid.Tables(0).Rows.Add(pRow)
@@ -254,7 +254,7 @@ Public Class Form1
 
         If Not strApp = "" Then
 
-            Dim PrgNameRaw() As String = strApp.Split("\")
+            Dim PrgNameRaw() As String = strApp.Split(Path.DirectorySeparatorChar)
             Dim PrgName As String = PrgNameRaw.Last
 
             Dim dict = New Dictionary(Of String, String)
@@ -263,7 +263,7 @@ Public Class Form1
             dict.Add("QBW32PremierProfessional.exe", "Quickbooks")
             dict.Add("mnyimprt.exe", "Microsoft Money")
             dict.Add("SBA.exe", "Office Accounting")
-            CheckBox2.Text = "Auto Notify " & If(dict.ContainsKey(PrgName), dict(PrgName), strApp.Split("\").Last)
+            CheckBox2.Text = "Auto Notify " & If(dict.ContainsKey(PrgName), dict(PrgName), strApp.Split(Path.DirectorySeparatorChar).Last)
 
         End If
 
@@ -561,7 +561,7 @@ Public Class Form1
 
                 For row = 0 To DataGridView1.RowCount - 1
 
-                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split("\").Last Then
+                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split(Path.DirectorySeparatorChar).Last Then
 
                         ' Update this row cel(0)
                         cell = DataGridView1(0, row)
@@ -579,7 +579,7 @@ Public Class Form1
 
                 For row = 0 To DataGridView1.RowCount - 1
 
-                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split("\").Last Then
+                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split(Path.DirectorySeparatorChar).Last Then
 
                         ' Update this row cel(0)
                         cell = DataGridView1(0, row)
@@ -597,7 +597,7 @@ Public Class Form1
 
                 For row = 0 To DataGridView1.RowCount - 1
 
-                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split("\").Last Then
+                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split(Path.DirectorySeparatorChar).Last Then
 
                         ' Update this row cel(0)
                         cell = DataGridView1(0, row)
@@ -617,7 +617,7 @@ Public Class Form1
 
                 For row = 0 To DataGridView1.RowCount - 1
 
-                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split("\").Last Then
+                    If DataGridView1(1, row).Value = state.aResult(0).ToString.Split(Path.DirectorySeparatorChar).Last Then
 
                         ' Update this row cel(0)
                         cell = DataGridView1(0, row)
@@ -829,9 +829,9 @@ Public Class Form1
         Try
 
             Dim pRow As DataRow = StatusGrid.Tables(0).NewRow
-            pRow(0) = e.FullPath.Split("\").Last
+            pRow(0) = e.FullPath.Split(Path.DirectorySeparatorChar).Last
             pRow(1) = FileDateTime(e.FullPath)
-            pRow(2) = IO.File.GetAccessControl(e.FullPath)
+            pRow(2) = "Checking CSV file .... "
             StatusGrid.Tables(0).Rows.Add(pRow)
             DataGridView1.Refresh()
 
@@ -919,7 +919,7 @@ Public Class Form1
             LinkLabel2.Visible = False
             Label3.Text = "Licensed Version"
 
-            Dim pthX() As String = My.Settings.MonPath.Split("\")
+            Dim pthX() As String = My.Settings.MonPath.Split(Path.DirectorySeparatorChar)
             LinkLabel1.Text = pthX(0) & "\" & pthX(1) & If(pthX(1) = pthX.Last, "", "\ .... \" & pthX.Last)
 
             FileSystemWatcher1.Path = My.Settings.MonPath.ToString
@@ -930,6 +930,7 @@ Public Class Form1
         ElseIf state.ValResult = CStr(False) Then
 
             StatLabel = "Your trial period has ended."
+            Label3.Text = StatLabel
 
             With Validation
 
@@ -945,6 +946,7 @@ Public Class Form1
             If 30 - state.RegResult < 0 Then
 
                 StatLabel = "Your trial period has ended."
+                Label3.Text = StatLabel
 
                 With Validation
 
@@ -958,8 +960,9 @@ Public Class Form1
             Else
 
                 StatLabel = "Trial Version. " & CStr(30 - state.RegResult) & " Days remaining."
+                Label3.Text = StatLabel
 
-                Dim pthX() As String = My.Settings.MonPath.Split("\")
+                Dim pthX() As String = My.Settings.MonPath.Split(Path.DirectorySeparatorChar)
                 LinkLabel1.Text = pthX(0) & "\" & pthX(1) & If(pthX(1) = pthX.Last, "", "\ .... \" & pthX.Last)
 
                 FileSystemWatcher1.Path = My.Settings.MonPath.ToString

@@ -24,7 +24,7 @@ Public Class WriteOFX_File
 
         For Each x As List(Of String) In kList
             Dim gstate As New WriteState
-            gstate.gResult = "UP," & x(0).Split("\").Last
+            gstate.gResult = "UP," & x(0).Split(Path.DirectorySeparatorChar).Last
             worker.ReportProgress(0, gstate)
             Dim tTable As DataTable = GetTools()
             Dim nRow As DataRow = Nothing
@@ -153,14 +153,14 @@ Public Class WriteOFX_File
 
             End Using
 
-            Dim dirString As String = x(0).ToString.Replace(x(0).Split("\").Last(), "OFX Files")
+            Dim dirString As String = x(0).ToString.Replace(x(0).Split(Path.DirectorySeparatorChar).Last(), "OFX Files")
             If Not Directory.Exists(dirString) Then
                 Directory.CreateDirectory(dirString)
             End If
 
-            Dim fName As String = x(0).ToString.Replace(x(0).Split("\").Last(), "OFX Files\") & x(0).ToUpper.Split("\").Last.Replace(".CSV", ".OFX")
+            Dim fName As String = x(0).ToString.Replace(x(0).Split(Path.DirectorySeparatorChar).Last(), "OFX Files\") & x(0).ToUpper.Split(Path.DirectorySeparatorChar).Last.Replace(".CSV", ".OFX")
             If File.Exists(fName) Then
-                gstate.gResult = "EX," & x(0).Split("\").Last
+                gstate.gResult = "EX," & x(0).Split(Path.DirectorySeparatorChar).Last
                 worker.ReportProgress(0, gstate)
             Else
                 Dim nDetails As New List(Of Object)
@@ -175,8 +175,10 @@ Public Class WriteOFX_File
 
                 Dim ofx As New OFXClass
                 ofx.WriteOFXStart(nDetails)
+                ' Auto Notify: hand the new OFX to the program that opens .ofx files.
+                If Not String.IsNullOrEmpty(My.Settings.AutoNotify.Trim) Then Process.Start(My.Settings.AutoNotify, ControlChars.Quote & fName & ControlChars.Quote)
                 GC.WaitForPendingFinalizers()
-                gstate.gResult = "DO," & x(0).Split("\").Last
+                gstate.gResult = "DO," & x(0).Split(Path.DirectorySeparatorChar).Last
                 worker.ReportProgress(0, gstate)
             End If
 
