@@ -1,0 +1,102 @@
+Imports Nationwide_OFX_Converter
+Imports Nationwide_OFX_Converter.My
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Sets up a fresh start (own monitored folder, trial data, settings) and drives Form1 on a
+''' thread of its own, as the program's UI thread does.
+''' </summary>
+Module ProgramHelper
+
+    Public ReadOnly CurrentAccountCsv As String = String.Join(vbCrLf,
+        """Account Name:"",""FlexAccount ****12345""",
+        """Account Balance:"",""£1,234.56""",
+        """Available Balance: "",""£1,234.56""",
+        "",
+        """Date"",""Transaction type"",""Description"",""Paid out"",""Paid in"",""Balance""",
+        """01 Dec 2026"",""Visa purchase"",""TESCO STORES 1234"",""£12.34"","""",""£1,222.22""",
+        """01 Dec 2026"",""Direct debit"",""COUNCIL TAX LONDON BOROUGH OF SOMEWHERE"",""£1,100.00"","""",""£122.22""",
+        """02 Dec 2026"",""Transfer from"",""SAVINGS"","""",""£100.00"",""£222.22""",
+        """03 Dec 2026"",""Bank credit"",""EMPLOYER LTD"","""",""£2,000.00"",""£2,222.22""",
+        """03 Dec 2026"",""Non-UK cash wdl fee"",""PARIS"",""£1.50"","""",""£2,220.72""")
+
+    Public Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "nofx-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ''' <summary>A first start on this machine: no trial data, settings at their defaults, no update check due.</summary>
+    Public Sub FreshStart(ByVal folder As String)
+        Dim trialData As String = Path.Combine(Computer.FileSystem.SpecialDirectories.MyDocuments, "galriNor")
+        If Directory.Exists(trialData) Then Directory.Delete(trialData, True)
+        Settings.Reset()
+        Settings.MonPath = folder
+        Settings.ckUpdate = CStr(Today.ToOADate)
+    End Sub
+
+    ''' <summary>Runs the action on a new STA thread, as a UI thread, and fails the test with its failure.</summary>
+    Public Sub OnUiThread(ByVal action As Action)
+        Dim failure As Exception = Nothing
+        Dim ui As New Threading.Thread(Sub()
+                                            Try
+                                                ' As Application.Run gives the program's main thread.
+                                                Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
+                                                action()
+                                            Catch ex As Exception
+                                                failure = ex
+                                            End Try
+                                        End Sub)
+        ui.SetApartmentState(Threading.ApartmentState.STA)
+        ui.Start()
+        ui.Join()
+        If failure IsNot Nothing Then Throw New Exception("On the UI thread: " & failure.ToString, failure)
+    End Sub
+
+    ''' <summary>Pumps the UI thread's messages until the condition holds, for 30 seconds at most.</summary>
+    Public Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim deadline As Date = Now.AddSeconds(30)
+        Do
+            Application.DoEvents()
+            If condition() Then Return True
+            Threading.Thread.Sleep(20)
+        Loop While Now < deadline
+        Return False
+    End Function
+
+    ''' <summary>Shows the main form's default instance, as My.Application does at start.</summary>
+    Public Function StartProgram() As Form1
+        Dim main As Form1 = MyProject.Forms.Form1
+        main.Show()
+        Return main
+    End Function
+
+    ''' <summary>Raises a control's event through its protected On... method, as a mouse or keyboard would.</summary>
+    Public Sub Raise(ByVal target As Control, ByVal onMethod As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(onMethod, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, {e})
+    End Sub
+
+    ''' <summary>Clicks the button once a window with that title is open (a dialog or message box), as the user answers it.</summary>
+    Public Sub Answer(ByVal title As String, ByVal button As String)
+        Dim watch As New Timer With {.Interval = 100}
+        AddHandler watch.Tick, Sub()
+                                   For Each dialog As Form In Application.OpenForms.Cast(Of Form).ToArray
+                                       If dialog.Text = title Then
+                                           watch.Stop()
+                                           dialog.Controls.OfType(Of Button).First(Function(b) b.Text = button).PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        watch.Start()
+    End Sub
+
+    ''' <summary>The grid's status text for a file name, or Nothing while it has no row.</summary>
+    Public Function Status(ByVal main As Form1, ByVal fileName As String) As String
+        For row = 0 To main.DataGridView1.RowCount - 1
+            If CStr(main.DataGridView1(1, row).Value) = fileName Then Return CStr(main.DataGridView1(3, row).Value)
+        Next
+        Return Nothing
+    End Function
+
+End Module
