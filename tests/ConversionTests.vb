@@ -6,17 +6,22 @@ Imports Nationwide_OFX_Converter.My
 Public Class ConversionTests
 
     ''' <summary>
-    ''' Checks a CSV, then writes what the check found, as Form1's CheckWorker and WriteWorker do;
-    ''' returns the OFX written under "OFX Files".
+    ''' Checks a CSV, then writes what the check found, on BackgroundWorkers joined as Form1's
+    ''' CheckWorker and WriteWorker are; returns the OFX written under "OFX Files".
     ''' </summary>
     Private Function Convert(ByVal csv As String) As String
         Dim csvPath As String = Path.Combine(NewFolder(), "statement.csv")
         File.WriteAllText(csvPath, csv)
-        Dim check As New CheckIfNationwide With {.SourceFile = {csvPath}}
-        Dim checked As New DoWorkEventArgs(check)
-        check.IsNationwide(New BackgroundWorker, checked)
-        Dim write As New WriteOFX_File With {.kList = checked.Result}
-        write.WriteNBS(New BackgroundWorker, New DoWorkEventArgs(write))
+        OnUiThread(Sub()
+                       Dim checkWorker As New BackgroundWorker, writeWorker As New BackgroundWorker, written As RunWorkerCompletedEventArgs = Nothing
+                       AddHandler checkWorker.DoWork, Sub(sender, e) DirectCast(e.Argument, CheckIfNationwide).IsNationwide(sender, e)
+                       AddHandler checkWorker.RunWorkerCompleted, Sub(sender, e) writeWorker.RunWorkerAsync(New WriteOFX_File With {.kList = e.Result})
+                       AddHandler writeWorker.DoWork, Sub(sender, e) DirectCast(e.Argument, WriteOFX_File).WriteNBS(sender, e)
+                       AddHandler writeWorker.RunWorkerCompleted, Sub(sender, e) written = e
+                       checkWorker.RunWorkerAsync(New CheckIfNationwide With {.SourceFile = {csvPath}})
+                       Assert.True(WaitFor(Function() written IsNot Nothing))
+                       Assert.Null(written.Error)
+                   End Sub)
         Return File.ReadAllText(Path.Combine(Path.GetDirectoryName(csvPath), "OFX Files", "STATEMENT.OFX"))
     End Function
 
@@ -95,7 +100,7 @@ Public Class ConversionTests
     <Fact>
     Public Sub OfxVer211ButtonGivesXml()
         FreshStart(NewFolder())
-        MyProject.Forms.Form1.RadioButton2.Checked = True
+        OnUiThread(Sub() MyProject.Forms.Form1.RadioButton2.Checked = True)
         Dim ofx As New Xml.XmlDocument
         ofx.LoadXml(Convert(CurrentAccountCsv))
 

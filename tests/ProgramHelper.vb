@@ -4,8 +4,8 @@ Imports Nationwide_OFX_Converter.My
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Sets up a fresh start (own monitored folder, trial data, settings) and drives Form1 on a
-''' thread of its own, as the program's UI thread does.
+''' Sets up a fresh start (own monitored folder, trial data, settings) and drives Form1 on one UI
+''' thread, as the program does.
 ''' </summary>
 Module ProgramHelper
 
@@ -20,6 +20,24 @@ Module ProgramHelper
         """02 Dec 2026"",""Transfer from"",""SAVINGS"","""",""£100.00"",""£222.22""",
         """03 Dec 2026"",""Bank credit"",""EMPLOYER LTD"","""",""£2,000.00"",""£2,222.22""",
         """03 Dec 2026"",""Non-UK cash wdl fee"",""PARIS"",""£1.50"","""",""£2,220.72""")
+
+    ' One UI thread for every test, as the program has one: Mono's WinForms posts every
+    ' BackgroundWorker report to the thread that first used WinForms.
+    Private ReadOnly UiWork As New Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly UiThread As Threading.Thread = StartUiThread()
+
+    Private Function StartUiThread() As Threading.Thread
+        Dim ui As New Threading.Thread(Sub()
+                                            Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
+                                            For Each work As Action In UiWork.GetConsumingEnumerable()
+                                                work()
+                                            Next
+                                        End Sub)
+        ui.IsBackground = True
+        ui.SetApartmentState(Threading.ApartmentState.STA)
+        ui.Start()
+        Return ui
+    End Function
 
     Public Function NewFolder() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "nofx-" & Guid.NewGuid.ToString("N"))
@@ -36,27 +54,26 @@ Module ProgramHelper
         Settings.ckUpdate = CStr(Today.ToOADate)
     End Sub
 
-    ''' <summary>Runs the action on a new STA thread, as a UI thread, and fails the test with its failure.</summary>
+    ''' <summary>Runs the action on the UI thread and fails the test with its failure.</summary>
     Public Sub OnUiThread(ByVal action As Action)
         Dim failure As Exception = Nothing
-        Dim ui As New Threading.Thread(Sub()
-                                            Try
-                                                ' As Application.Run gives the program's main thread.
-                                                Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
-                                                action()
-                                            Catch ex As Exception
-                                                failure = ex
-                                            End Try
-                                        End Sub)
-        ui.SetApartmentState(Threading.ApartmentState.STA)
-        ui.Start()
-        ui.Join()
+        Using done As New Threading.ManualResetEventSlim
+            UiWork.Add(Sub()
+                           Try
+                               action()
+                           Catch ex As Exception
+                               failure = ex
+                           End Try
+                           done.Set()
+                       End Sub)
+            done.Wait()
+        End Using
         If failure IsNot Nothing Then Throw New Exception("On the UI thread: " & failure.ToString, failure)
     End Sub
 
     ''' <summary>Pumps the UI thread's messages until the condition holds, for 30 seconds at most.</summary>
-    Public Function WaitFor(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim deadline As Date = Now.AddSeconds(30)
+    Public Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal seconds As Integer = 30) As Boolean
+        Dim deadline As Date = Now.AddSeconds(seconds)
         Do
             Application.DoEvents()
             If condition() Then Return True
@@ -65,8 +82,10 @@ Module ProgramHelper
         Return False
     End Function
 
-    ''' <summary>Shows the main form's default instance, as My.Application does at start.</summary>
+    ''' <summary>Shows a new main form as the default instance, as My.Application does at start.</summary>
     Public Function StartProgram() As Form1
+        MyProject.Forms.Form1 = Nothing
+        MyProject.Forms.Validation = Nothing
         Dim main As Form1 = MyProject.Forms.Form1
         main.Show()
         Return main

@@ -1,4 +1,5 @@
 Imports Nationwide_OFX_Converter
+Imports Nationwide_OFX_Converter.My
 
 Public Class StartTests
 
@@ -12,12 +13,40 @@ Public Class StartTests
         OnUiThread(Sub()
                        Dim main As Form1 = StartProgram()
                        Assert.True(WaitFor(Function() If(Status(main, "current.csv"), "").StartsWith("OFX written on ") AndAlso Status(main, "other.csv") = "Not a Natiowide BS file."),
-                                   "label3: " & main.Label3.Text & "; link: " & main.LinkLabel1.Text & "; rows: " & main.DataGridView1.RowCount & "; current.csv: " & Status(main, "current.csv") & "; other.csv: " & Status(main, "other.csv"))
+                                   "current.csv: " & Status(main, "current.csv") & "; other.csv: " & Status(main, "other.csv"))
                        Assert.Equal("Trial Version. 30 Days remaining.", main.Label3.Text)
                        Assert.StartsWith("Version: 1.0.0.5", main.Label5.Text)
                        main.Close()
                    End Sub)
         Assert.True(File.Exists(Path.Combine(folder, "OFX Files", "CURRENT.OFX")))
+    End Sub
+
+    <Fact>
+    Public Sub EndedTrialShowsValidationWithExitOnlyAndListsNothing()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "current.csv"), CurrentAccountCsv)
+        FreshStart(folder)
+        ' Trial data from an install 40 days ago, made as the program makes it.
+        Dim trialData As String = Path.Combine(Computer.FileSystem.SpecialDirectories.MyDocuments, "galriNor")
+        Directory.CreateDirectory(trialData)
+        File.WriteAllText(Path.Combine(trialData, "NatData.sys"), NationwideSpace.InvIP_OFX.EncryptData(NationwideSpace.InvIP_OFX.EncryptData(CStr(CInt(Today.ToOADate) - 40)) & ",x"))
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Dim shown As String = Nothing
+                       Dim validation As Validation = MyProject.Forms.Validation
+                       AddHandler validation.Shown, Sub()
+                                                        shown = validation.Label1.Text & "|" & validation.Button2.Visible & "|" & validation.Button3.Visible
+                                                        validation.BeginInvoke(New Action(AddressOf validation.Close))
+                                                    End Sub
+                       Assert.True(WaitFor(Function() shown IsNot Nothing AndAlso Not validation.Visible))
+                       Assert.Equal("Your trial period has ended.|False|True", shown)
+                       Assert.Equal("Your trial period has ended.", main.Label3.Text)
+                       WaitFor(Function() main.DataGridView1.RowCount > 0, 3)
+                       Assert.Equal(0, main.DataGridView1.RowCount)
+                       main.Close()
+                   End Sub)
+        Assert.False(Directory.Exists(Path.Combine(folder, "OFX Files")))
     End Sub
 
 End Class
