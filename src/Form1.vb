@@ -874,7 +874,7 @@ Public Class Form1
     Function reWrite() As Boolean
 
         Dim wlist As New List(Of String) _
-            From {My.Settings.MonPath & "\" & Me.DataGridView1(1, GIndex(0)).Value.ToString}
+            From {My.Settings.MonPath & Path.DirectorySeparatorChar & Me.DataGridView1(1, GIndex(0)).Value.ToString}
 
         Dim pth As String = My.Settings.MonPath & "\OFX Files\" & Me.DataGridView1(1, GIndex(0)).Value.ToString.ToUpper.Replace(".CSV", ".OFX")
         If File.Exists(pth) Then File.Delete(pth)

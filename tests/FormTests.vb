@@ -1,0 +1,99 @@
+Imports Nationwide_OFX_Converter
+Imports Nationwide_OFX_Converter.My
+
+Public Class FormTests
+
+    <Fact>
+    Public Sub SelectedFolderIsListedConvertedAndRemembered()
+        FreshStart(NewFolder())
+        Dim selected As String = NewFolder()
+        File.WriteAllText(Path.Combine(selected, "current.csv"), CurrentAccountCsv)
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Assert.True(WaitFor(Function() main.LinkLabel1.Text <> "Starting Please wait ......"))
+                       main.FolderBrowserDialog1.SelectedPath = selected
+                       Answer("Browse For Folder", "OK")
+                       main.Button1.PerformClick()
+                       Assert.True(WaitFor(Function() If(Status(main, "current.csv"), "").StartsWith("OFX written on ")))
+                       Assert.Equal(selected, Settings.MonPath)
+                       Assert.Equal(selected, main.FileSystemWatcher1.Path)
+                       main.Close()
+                   End Sub)
+        Assert.True(File.Exists(Path.Combine(selected, "OFX Files", "CURRENT.OFX")))
+    End Sub
+
+    <Fact>
+    Public Sub CsvDroppedIntoWatchedFolderGetsARowAndItsOfx()
+        Dim folder As String = NewFolder()
+        FreshStart(folder)
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Assert.True(WaitFor(Function() main.LinkLabel1.Text <> "Starting Please wait ......"))
+                       File.WriteAllText(Path.Combine(folder, "dropped.csv"), CurrentAccountCsv)
+                       Assert.True(WaitFor(Function() If(Status(main, "dropped.csv"), "").StartsWith("OFX written on ")), Status(main, "dropped.csv"))
+                       main.Close()
+                   End Sub)
+        Assert.True(File.Exists(Path.Combine(folder, "OFX Files", "DROPPED.OFX")))
+    End Sub
+
+    <Fact>
+    Public Sub ReWriteFromTheRowsMenuWritesTheOfxAgain()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "current.csv"), CurrentAccountCsv)
+        FreshStart(folder)
+        Dim ofx As String = Path.Combine(folder, "OFX Files", "CURRENT.OFX")
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Assert.True(WaitFor(Function() If(Status(main, "current.csv"), "").StartsWith("OFX written on ")))
+                       File.WriteAllText(ofx, "stale")
+                       Dim row As Integer = Enumerable.Range(0, main.DataGridView1.RowCount).First(Function(r) CStr(main.DataGridView1(1, r).Value) = "current.csv")
+                       Raise(main.DataGridView1, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, row, 5, 5, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)))
+                       main.ToolStripMenuItem1.PerformClick()
+                       main.DGridMenu.Close()
+                       Assert.True(WaitFor(Function() File.Exists(ofx) AndAlso File.ReadAllText(ofx).StartsWith("OFXHEADER:100")))
+                       main.Close()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CreditCardBoxRemembersDigitsAndMarksAnEmptyBox()
+        FreshStart(NewFolder())
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       main.TextBox2.Text = ""
+                       Raise(main.TextBox2, "OnLeave", EventArgs.Empty)
+                       Assert.Equal("Enter the last 4 digits to identify creditcard account.", main.ErrorProvider1.GetError(main.TextBox2))
+                       main.TextBox2.Text = "4321"
+                       Raise(main.TextBox2, "OnLeave", EventArgs.Empty)
+                       Assert.Equal("4321", Settings.CCDigits)
+                       main.Close()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsSavedAtExitAreReadBackByTheNextStart()
+        Dim folder As String = NewFolder()
+        FreshStart(folder)
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Settings.CCDigits = "4321"
+                       main.RadioButton2.Checked = True
+                       main.Button2.PerformClick()
+                       Assert.True(main.IsDisposed)
+
+                       ' What a new start reads back from the store.
+                       Settings.Reload()
+                       Assert.Equal({folder, "4321", "211", "1.0.0.5"}, {Settings.MonPath, Settings.CCDigits, Settings.OFXVersion, Settings.SettingsVersion})
+                       main = StartProgram()
+                       Assert.Equal("4321", main.TextBox2.Text)
+                       Assert.True(main.RadioButton2.Checked)
+                       main.Close()
+                   End Sub)
+    End Sub
+
+End Class
