@@ -1000,8 +1000,10 @@ Public Class Form1
             Try
 
                 Dim Client As New Net.WebClient
-                Dim Read As New StreamReader(Client.OpenRead("http://vendor.example/Downloads/Versions.txt"))
-                e.Result = Read.ReadToEnd
+                ' Closed when read: Mono keeps the connection of an open response, two at most.
+                Using Read As New StreamReader(Client.OpenRead("http://vendor.example/Downloads/Versions.txt"))
+                    e.Result = Read.ReadToEnd
+                End Using
 
             Catch ex As Exception
 
