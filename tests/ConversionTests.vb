@@ -100,7 +100,11 @@ Public Class ConversionTests
     <Fact>
     Public Sub OfxVer211ButtonGivesXml()
         FreshStart(NewFolder())
-        OnUiThread(Sub() MyProject.Forms.Form1.RadioButton2.Checked = True)
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       main.RadioButton2.Checked = True
+                       main.Close()
+                   End Sub)
         Dim ofx As New Xml.XmlDocument
         ofx.LoadXml(Convert(CurrentAccountCsv))
 

@@ -11,7 +11,6 @@ Public Class FormTests
 
         OnUiThread(Sub()
                        Dim main As Form1 = StartProgram()
-                       Assert.True(WaitFor(Function() main.LinkLabel1.Text <> "Starting Please wait ......"))
                        main.FolderBrowserDialog1.SelectedPath = selected
                        Answer("Browse For Folder", "OK")
                        main.Button1.PerformClick()
@@ -30,7 +29,6 @@ Public Class FormTests
 
         OnUiThread(Sub()
                        Dim main As Form1 = StartProgram()
-                       Assert.True(WaitFor(Function() main.LinkLabel1.Text <> "Starting Please wait ......"))
                        File.WriteAllText(Path.Combine(folder, "dropped.csv"), CurrentAccountCsv)
                        Assert.True(WaitFor(Function() If(Status(main, "dropped.csv"), "").StartsWith("OFX written on ")), Status(main, "dropped.csv"))
                        main.Close()

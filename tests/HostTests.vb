@@ -30,7 +30,6 @@ Public Class HostTests
         Try
             OnUiThread(Sub()
                            Dim main As Form1 = StartProgram()
-                           Assert.True(WaitFor(Function() main.Label3.Text.StartsWith("Trial Version.")))
                            Raise(main, "OnKeyDown", New KeyEventArgs(Keys.F9))
                            Assert.True(WaitFor(Function() main.Label3.Text = "No Updates available."), main.Label3.Text)
 

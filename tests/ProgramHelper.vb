@@ -82,12 +82,19 @@ Module ProgramHelper
         Return False
     End Function
 
-    ''' <summary>Shows a new main form as the default instance, as My.Application does at start.</summary>
-    Public Function StartProgram() As Form1
+    ''' <summary>
+    ''' Shows a new main form as the default instance, as My.Application does at start, and waits
+    ''' until the start has listed and converted the monitored folder (so that no late report of
+    ''' a closed form lists the next test's folder).
+    ''' </summary>
+    Public Function StartProgram(Optional ByVal listsFolder As Boolean = True) As Form1
         MyProject.Forms.Form1 = Nothing
         MyProject.Forms.Validation = Nothing
         Dim main As Form1 = MyProject.Forms.Form1
+        Dim converted As Boolean = False
+        AddHandler main.WriteWorker.RunWorkerCompleted, Sub() converted = True
         main.Show()
+        If listsFolder Then Assert.True(WaitFor(Function() converted), "The start did not convert the folder.")
         Return main
     End Function
 

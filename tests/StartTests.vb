@@ -32,7 +32,7 @@ Public Class StartTests
         File.WriteAllText(Path.Combine(trialData, "NatData.sys"), NationwideSpace.InvIP_OFX.EncryptData(NationwideSpace.InvIP_OFX.EncryptData(CStr(CInt(Today.ToOADate) - 40)) & ",x"))
 
         OnUiThread(Sub()
-                       Dim main As Form1 = StartProgram()
+                       Dim main As Form1 = StartProgram(listsFolder:=False)
                        Dim shown As String = Nothing
                        Dim validation As Validation = MyProject.Forms.Validation
                        AddHandler validation.Shown, Sub()
