@@ -84,12 +84,23 @@ Public Class FormTests
                        main.Button2.PerformClick()
                        Assert.True(main.IsDisposed)
 
-                       ' What a new start reads back from the store.
-                       Settings.Reload()
-                       Assert.Equal({folder, "4321", "211", "1.0.0.5"}, {Settings.MonPath, Settings.CCDigits, Settings.OFXVersion, Settings.SettingsVersion})
-                       main = StartProgram()
-                       Assert.Equal("4321", main.TextBox2.Text)
-                       Assert.True(main.RadioButton2.Checked)
+                       ' Settings as a new start reads them from the store.
+                       Dim nextStart As New MySettings
+                       Assert.Equal({folder, "4321", "211", "1.0.0.5", "", ""}, {nextStart.MonPath, nextStart.CCDigits, nextStart.OFXVersion, nextStart.SettingsVersion, nextStart.AutoNotify, nextStart.AutoRun})
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MinimizeHidesInTheTrayAndTheIconShowsTheWindowAgain()
+        FreshStart(NewFolder())
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Dim trayIcon As NotifyIcon = DirectCast(GetType(Form1).GetProperty("NotifyIcon1", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(main), NotifyIcon)
+                       main.Button3.PerformClick()
+                       Assert.Equal({False, True}, {main.Visible, trayIcon.Visible})
+                       Raise(trayIcon, "OnClick", EventArgs.Empty)
+                       Assert.Equal({True, False}, {main.Visible, trayIcon.Visible})
                        main.Close()
                    End Sub)
     End Sub

@@ -49,7 +49,11 @@ Module ProgramHelper
     Public Sub FreshStart(ByVal folder As String)
         Dim trialData As String = Path.Combine(Computer.FileSystem.SpecialDirectories.MyDocuments, "galriNor")
         If Directory.Exists(trialData) Then Directory.Delete(trialData, True)
-        Settings.Reset()
+        ' No settings stored yet, as on a first start.
+        For Each stored As String In Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories)
+            File.Delete(stored)
+        Next
+        Settings.Reload()
         Settings.MonPath = folder
         Settings.ckUpdate = CStr(Today.ToOADate)
     End Sub
@@ -98,8 +102,8 @@ Module ProgramHelper
         Return main
     End Function
 
-    ''' <summary>Raises a control's event through its protected On... method, as a mouse or keyboard would.</summary>
-    Public Sub Raise(ByVal target As Control, ByVal onMethod As String, ByVal e As EventArgs)
+    ''' <summary>Raises a control's or component's event through its On... method, as a mouse or keyboard would.</summary>
+    Public Sub Raise(ByVal target As Object, ByVal onMethod As String, ByVal e As EventArgs)
         target.GetType().GetMethod(onMethod, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, {e})
     End Sub
 

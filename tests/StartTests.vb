@@ -3,6 +3,17 @@ Imports Nationwide_OFX_Converter.My
 
 Public Class StartTests
 
+    ''' <summary>What the Validation dialog showed: its status, then whether Button2 and Button3 were visible.</summary>
+    Private validationShown As String
+
+    Private Sub CloseValidationWhenShown()
+        Dim validation As Validation = MyProject.Forms.Validation
+        AddHandler validation.Shown, Sub()
+                                         validationShown = validation.Label1.Text & "|" & validation.Button2.Visible & "|" & validation.Button3.Visible
+                                         validation.BeginInvoke(New Action(AddressOf validation.Close))
+                                     End Sub
+    End Sub
+
     <Fact>
     Public Sub FreshStartShowsTrialListsFolderAndConvertsNationwideFiles()
         Dim folder As String = NewFolder()
@@ -33,20 +44,28 @@ Public Class StartTests
 
         OnUiThread(Sub()
                        Dim main As Form1 = StartProgram(listsFolder:=False)
-                       Dim shown As String = Nothing
-                       Dim validation As Validation = MyProject.Forms.Validation
-                       AddHandler validation.Shown, Sub()
-                                                        shown = validation.Label1.Text & "|" & validation.Button2.Visible & "|" & validation.Button3.Visible
-                                                        validation.BeginInvoke(New Action(AddressOf validation.Close))
-                                                    End Sub
-                       Assert.True(WaitFor(Function() shown IsNot Nothing AndAlso Not validation.Visible))
-                       Assert.Equal("Your trial period has ended.|False|True", shown)
+                       CloseValidationWhenShown()
+                       Assert.True(WaitFor(Function() validationShown IsNot Nothing AndAlso Not MyProject.Forms.Validation.Visible))
+                       Assert.Equal("Your trial period has ended.|False|True", validationShown)
                        Assert.Equal("Your trial period has ended.", main.Label3.Text)
                        WaitFor(Function() main.DataGridView1.RowCount > 0, 3)
                        Assert.Equal(0, main.DataGridView1.RowCount)
                        main.Close()
                    End Sub)
         Assert.False(Directory.Exists(Path.Combine(folder, "OFX Files")))
+    End Sub
+
+    <Fact>
+    Public Sub F6ShowsTheTrialStatusWithContinue()
+        FreshStart(NewFolder())
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       CloseValidationWhenShown()
+                       Raise(main, "OnKeyDown", New KeyEventArgs(Keys.F6))
+                       Assert.Equal("Trial Version. 30 Days remaining.|True|False", validationShown)
+                       main.Close()
+                   End Sub)
     End Sub
 
 End Class
