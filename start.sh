@@ -13,7 +13,7 @@ pids=()
 trap 'kill "${pids[@]}" 2>/dev/null || true' EXIT
 if [ -z "${DISPLAY:-}" ]; then
   n=90
-  while [ -e "/tmp/.X11-unix/X$n" ]; do n=$((n + 1)); done
+  while [ -e "/tmp/.X11-unix/X$n" ] || [ -e "/tmp/.X$n-lock" ]; do n=$((n + 1)); done
   Xvfb ":$n" -noreset -screen 0 1280x1024x24 >/dev/null 2>&1 & pids+=($!)
   export DISPLAY=":$n"
   until [ -e "/tmp/.X11-unix/X$n" ]; do sleep 0.1; done
