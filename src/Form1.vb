@@ -307,7 +307,8 @@ Public Class Form1
         If Environment.GetCommandLineArgs.Contains("/min") Then
 
             NotifyIcon1.Visible = True
-            Hide()
+            ' Hidden once shown: a form hidden in its own Load is shown all the same.
+            BeginInvoke(New MethodInvoker(AddressOf Hide))
 
         End If
 
