@@ -49,10 +49,13 @@ Module ProgramHelper
     Public Sub FreshStart(ByVal folder As String)
         Dim trialData As String = Path.Combine(Computer.FileSystem.SpecialDirectories.MyDocuments, "galriNor")
         If Directory.Exists(trialData) Then Directory.Delete(trialData, True)
-        ' No settings stored yet, as on a first start.
-        For Each stored As String In Directory.GetFiles(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "user.config", SearchOption.AllDirectories)
-            File.Delete(stored)
-        Next
+        ' No settings stored yet, as on a first start (Mono keeps them in <local app data>\<company>\<test assembly>*).
+        Dim localData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
+        If Directory.Exists(localData) Then
+            For Each stored As String In Directory.GetDirectories(localData).SelectMany(Function(company) Directory.GetDirectories(company, "NationwideOFXConverter.Tests*"))
+                File.Delete(Path.Combine(stored, "user.config"))
+            Next
+        End If
         Settings.Reload()
         Settings.MonPath = folder
         Settings.ckUpdate = CStr(Today.ToOADate)
