@@ -32,6 +32,7 @@ Public Class OFXClass
         End If
 
         Dim creditCard As Boolean = (nDetails(1).ToString = "CREDITCARD")
+        Dim statementAggregates() As String = If(creditCard, {"CREDITCARDMSGSRSV1", "CCSTMTTRNRS", "CCSTMTRS"}, {"BANKMSGSRSV1", "STMTTRNRS", "STMTRS"})
 
         OpenTag("OFX")
         OpenTag("SIGNONMSGSRSV1")
@@ -42,11 +43,11 @@ Public Class OFXClass
         CloseTag("SONRS")
         CloseTag("SIGNONMSGSRSV1")
 
-        OpenTag(If(creditCard, "CREDITCARDMSGSRSV1", "BANKMSGSRSV1"))
-        OpenTag(If(creditCard, "CCSTMTTRNRS", "STMTTRNRS"))
+        OpenTag(statementAggregates(0))
+        OpenTag(statementAggregates(1))
         Element("TRNUID", "1")
         WriteStatus()
-        OpenTag(If(creditCard, "CCSTMTRS", "STMTRS"))
+        OpenTag(statementAggregates(2))
         Element("CURDEF", "GBP")
         If creditCard Then
             OpenTag("CCACCTFROM")
@@ -79,9 +80,9 @@ Public Class OFXClass
         Element("BALAMT", nDetails(3))
         Element("DTASOF", nDetails(4))
         CloseTag("LEDGERBAL")
-        CloseTag(If(creditCard, "CCSTMTRS", "STMTRS"))
-        CloseTag(If(creditCard, "CCSTMTTRNRS", "STMTTRNRS"))
-        CloseTag(If(creditCard, "CREDITCARDMSGSRSV1", "BANKMSGSRSV1"))
+        For Each aggregate As String In statementAggregates.Reverse
+            CloseTag(aggregate)
+        Next
         CloseTag("OFX")
 
         File.WriteAllText(nDetails(0).ToString, ofxText.ToString, fileEncoding)
