@@ -16,6 +16,8 @@ Imports Microsoft.Win32
 
 Module VendorStub
 
+    Private ReadOnly Self As String = Reflection.Assembly.GetExecutingAssembly().Location
+
     Sub Main(ByVal args As String())
         Select Case If(args.Length > 0, args(0), "")
             Case "serve"
@@ -23,8 +25,7 @@ Module VendorStub
             Case "register"
                 Register()
             Case Else
-                Dim self As String = Reflection.Assembly.GetExecutingAssembly().Location
-                File.AppendAllText(Path.Combine(Path.GetDirectoryName(self), "recorded.txt"), Path.GetFileName(self) & " " & String.Join(" ", args) & vbLf)
+                File.AppendAllText(Path.Combine(Path.GetDirectoryName(Self), "recorded.txt"), Path.GetFileName(Self) & " " & String.Join(" ", args) & vbLf)
         End Select
     End Sub
 
@@ -45,7 +46,7 @@ Module VendorStub
                     Case "/Downloads/Versions.txt"
                         body = File.ReadAllBytes(versionsFile)
                     Case "/DownloadNOFXC.php"
-                        body = File.ReadAllBytes(Reflection.Assembly.GetExecutingAssembly().Location)
+                        body = File.ReadAllBytes(Self)
                     Case Else
                         status = "404 Not Found"
                         body = Encoding.ASCII.GetBytes("Not found")
@@ -60,7 +61,7 @@ Module VendorStub
     Private Sub Register()
         Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run").Close()
         Registry.ClassesRoot.CreateSubKey(".ofx").SetValue("", "VendorStub.ofx")
-        Registry.ClassesRoot.CreateSubKey("VendorStub.ofx\shell\open\command").SetValue("", """" & Reflection.Assembly.GetExecutingAssembly().Location & """ ""%1""")
+        Registry.ClassesRoot.CreateSubKey("VendorStub.ofx\shell\open\command").SetValue("", """" & Self & """ ""%1""")
     End Sub
 
 End Module

@@ -45,10 +45,12 @@ Module ProgramHelper
         Return folder
     End Function
 
+    ''' <summary>Where NationwideIP keeps the trial data.</summary>
+    Public ReadOnly TrialData As String = Path.Combine(Computer.FileSystem.SpecialDirectories.MyDocuments, "galriNor")
+
     ''' <summary>A first start on this machine: no trial data, settings at their defaults, no update check due.</summary>
     Public Sub FreshStart(ByVal folder As String)
-        Dim trialData As String = Path.Combine(Computer.FileSystem.SpecialDirectories.MyDocuments, "galriNor")
-        If Directory.Exists(trialData) Then Directory.Delete(trialData, True)
+        If Directory.Exists(TrialData) Then Directory.Delete(TrialData, True)
         ' No settings stored yet, as on a first start (Mono keeps them in <local app data>\<company>\<test assembly>*).
         Dim localData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
         If Directory.Exists(localData) Then

@@ -38,9 +38,8 @@ Public Class StartTests
         File.WriteAllText(Path.Combine(folder, "current.csv"), CurrentAccountCsv)
         FreshStart(folder)
         ' Trial data from an install 40 days ago, made as the program makes it.
-        Dim trialData As String = Path.Combine(Computer.FileSystem.SpecialDirectories.MyDocuments, "galriNor")
-        Directory.CreateDirectory(trialData)
-        File.WriteAllText(Path.Combine(trialData, "NatData.sys"), NationwideSpace.InvIP_OFX.EncryptData(NationwideSpace.InvIP_OFX.EncryptData(CStr(CInt(Today.ToOADate) - 40)) & ",x"))
+        Directory.CreateDirectory(TrialData)
+        File.WriteAllText(Path.Combine(TrialData, "NatData.sys"), NationwideSpace.InvIP_OFX.EncryptData(NationwideSpace.InvIP_OFX.EncryptData(CStr(CInt(Today.ToOADate) - 40)) & ",x"))
 
         OnUiThread(Sub()
                        Dim main As Form1 = StartProgram(listsFolder:=False)
