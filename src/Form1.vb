@@ -1179,9 +1179,11 @@ Public Class Form1
         If e.KeyValue = 116 Then
 
             ' F5 Pressed to Re-Write selected Row
-            Dim scnt As Integer = DataGridView1.GetCellCount(DataGridViewElementStates.Selected)
+            Dim scnt As Integer = DataGridView1.SelectedCells.Count
 
             If scnt > 0 Then
+
+                GIndex.Clear()
 
                 For num = 0 To scnt - 1
 

@@ -57,6 +57,38 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub F5ReWritesTheSelectedRowsOfxAndNoOther()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "first.csv"), CurrentAccountCsv)
+        File.WriteAllText(Path.Combine(folder, "second.csv"), CurrentAccountCsv)
+        FreshStart(folder)
+        Dim first As String = Path.Combine(folder, "OFX Files", "FIRST.OFX"), second As String = Path.Combine(folder, "OFX Files", "SECOND.OFX")
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Dim rowOf = Function(name As String) Enumerable.Range(0, main.DataGridView1.RowCount).First(Function(r) CStr(main.DataGridView1(1, r).Value) = name)
+                       Dim rewritten = Function(ofx As String) File.Exists(ofx) AndAlso File.ReadAllText(ofx).StartsWith("OFXHEADER:100")
+                       Assert.True(WaitFor(Function() rewritten(first) AndAlso rewritten(second)))
+
+                       ' A row clicked, then F5 on the grid.
+                       File.WriteAllText(first, "stale")
+                       main.DataGridView1.CurrentCell = main.DataGridView1(1, rowOf("first.csv"))
+                       Raise(main.DataGridView1, "OnCellClick", New DataGridViewCellEventArgs(1, rowOf("first.csv")))
+                       Raise(main.DataGridView1, "OnKeyDown", New KeyEventArgs(Keys.F5))
+                       Assert.True(WaitFor(Function() rewritten(first)))
+
+                       ' The selection moved to another row (as the arrow keys move it), then F5.
+                       File.WriteAllText(first, "stale")
+                       File.WriteAllText(second, "stale")
+                       main.DataGridView1.CurrentCell = main.DataGridView1(1, rowOf("second.csv"))
+                       Raise(main.DataGridView1, "OnKeyDown", New KeyEventArgs(Keys.F5))
+                       Assert.True(WaitFor(Function() rewritten(second)))
+                       Assert.Equal("stale", File.ReadAllText(first))
+                       main.Close()
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub CreditCardBoxRemembersDigitsAndMarksAnEmptyBox()
         FreshStart(NewFolder())
 
