@@ -39,8 +39,10 @@ Public Class HostTests
                            Raise(main, "OnKeyDown", New KeyEventArgs(Keys.F9))
                            Assert.True(WaitFor(Function() main.IsDisposed), main.Label3.Text)
                        End Sub)
-            Assert.True(WaitFor(Function() File.Exists(Path.Combine(galriNor, "recorded.txt"))))
-            Assert.Equal("NationwideUpdate.exe /s /currentuser", File.ReadAllText(Path.Combine(galriNor, "recorded.txt")).Trim)
+            Dim recorded As String = Path.Combine(galriNor, "recorded.txt")
+            ' Waits for the installer's whole line, not only for its file.
+            Assert.True(WaitFor(Function() File.Exists(recorded) AndAlso File.ReadAllText(recorded).EndsWith(vbLf)))
+            Assert.Equal("NationwideUpdate.exe /s /currentuser", File.ReadAllText(recorded).Trim)
         Finally
             site.Kill()
         End Try
