@@ -18,7 +18,9 @@ Public Class Validation
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
 
-        Application.Exit()
+        ' Quit from the program's own loop once Close has ended this dialog's: Mono's modal loop would take the quit for itself.
+        Close()
+        Owner.BeginInvoke(New MethodInvoker(AddressOf Application.Exit))
 
     End Sub
 

@@ -14,6 +14,12 @@ Public Class StartTests
                                      End Sub
     End Sub
 
+    ''' <summary>Trial data from an install 40 days ago, made as the program makes it.</summary>
+    Private Sub EndedTrial()
+        Directory.CreateDirectory(TrialData)
+        File.WriteAllText(Path.Combine(TrialData, "NatData.sys"), NationwideSpace.InvIP_OFX.EncryptData(NationwideSpace.InvIP_OFX.EncryptData(CStr(CInt(Today.ToOADate) - 40)) & ",x"))
+    End Sub
+
     <Fact>
     Public Sub FreshStartShowsTrialListsFolderAndConvertsNationwideFiles()
         Dim folder As String = NewFolder()
@@ -37,9 +43,7 @@ Public Class StartTests
         Dim folder As String = NewFolder()
         File.WriteAllText(Path.Combine(folder, "current.csv"), CurrentAccountCsv)
         FreshStart(folder)
-        ' Trial data from an install 40 days ago, made as the program makes it.
-        Directory.CreateDirectory(TrialData)
-        File.WriteAllText(Path.Combine(TrialData, "NatData.sys"), NationwideSpace.InvIP_OFX.EncryptData(NationwideSpace.InvIP_OFX.EncryptData(CStr(CInt(Today.ToOADate) - 40)) & ",x"))
+        EndedTrial()
 
         OnUiThread(Sub()
                        Dim main As Form1 = StartProgram(listsFolder:=False)
@@ -52,6 +56,44 @@ Public Class StartTests
                        main.Close()
                    End Sub)
         Assert.False(Directory.Exists(Path.Combine(folder, "OFX Files")))
+    End Sub
+
+    <Fact>
+    Public Sub ExitOnTheEndedTrialDialogEndsTheProgramsMessageLoop()
+        FreshStart(NewFolder())
+        EndedTrial()
+        Dim endedByExit As Boolean
+
+        OnUiThread(Sub()
+                       MyProject.Forms.Form1 = Nothing
+                       MyProject.Forms.Validation = Nothing
+                       ' The main form run by a message loop, as My.Application runs it at start.
+                       Dim program As New ApplicationContext(MyProject.Forms.Form1)
+                       Dim validation As Validation = MyProject.Forms.Validation
+                       ' Exit clicked with the mouse (xdotool), a message of the dialog's loop as a user's click is.
+                       Dim click As New Timer With {.Interval = 100}
+                       AddHandler click.Tick, Sub()
+                                                  click.Stop()
+                                                  Dim at As Drawing.Point = validation.Button3.PointToScreen(New Drawing.Point(validation.Button3.Width \ 2, validation.Button3.Height \ 2))
+                                                  Process.Start("xdotool", "mousemove " & at.X & " " & at.Y & " click 1")
+                                              End Sub
+                       AddHandler validation.Shown, Sub() click.Start()
+                       ' The time limit ends the loop itself when Exit does not (Mono posts the quit to the context's main form, gone by then).
+                       Dim limit As New Timer With {.Interval = 15000}
+                       AddHandler limit.Tick, Sub()
+                                                  limit.Stop()
+                                                  program.MainForm = Nothing
+                                                  Windows.Forms.Application.ExitThread()
+                                              End Sub
+                       limit.Start()
+                       Windows.Forms.Application.Run(program)
+                       endedByExit = limit.Enabled
+                       limit.Dispose()
+                       click.Dispose()
+                       ' The run took the UI thread's context away; the next tests need it.
+                       Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext)
+                   End Sub)
+        Assert.True(endedByExit, "Exit on the Validation dialog did not end the program.")
     End Sub
 
     <Fact>
