@@ -47,11 +47,11 @@ Public Class FormTests
                        Dim main As Form1 = StartProgram()
                        Assert.True(WaitFor(Function() If(Status(main, "current.csv"), "").StartsWith("OFX written on ")))
                        File.WriteAllText(ofx, "stale")
-                       Dim row As Integer = Enumerable.Range(0, main.DataGridView1.RowCount).First(Function(r) CStr(main.DataGridView1(1, r).Value) = "current.csv")
+                       Dim row As Integer = RowOf(main, "current.csv")
                        Raise(main.DataGridView1, "OnCellMouseClick", New DataGridViewCellMouseEventArgs(1, row, 5, 5, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)))
                        main.ToolStripMenuItem1.PerformClick()
                        main.DGridMenu.Close()
-                       Assert.True(WaitFor(Function() File.Exists(ofx) AndAlso File.ReadAllText(ofx).StartsWith("OFXHEADER:100")))
+                       Assert.True(WaitFor(Function() IsWrittenOfx(ofx)))
                        main.Close()
                    End Sub)
     End Sub
@@ -66,23 +66,21 @@ Public Class FormTests
 
         OnUiThread(Sub()
                        Dim main As Form1 = StartProgram()
-                       Dim rowOf = Function(name As String) Enumerable.Range(0, main.DataGridView1.RowCount).First(Function(r) CStr(main.DataGridView1(1, r).Value) = name)
-                       Dim rewritten = Function(ofx As String) File.Exists(ofx) AndAlso File.ReadAllText(ofx).StartsWith("OFXHEADER:100")
-                       Assert.True(WaitFor(Function() rewritten(first) AndAlso rewritten(second)))
+                       Assert.True(WaitFor(Function() IsWrittenOfx(first) AndAlso IsWrittenOfx(second)))
 
                        ' A row clicked, then F5 on the grid.
                        File.WriteAllText(first, "stale")
-                       main.DataGridView1.CurrentCell = main.DataGridView1(1, rowOf("first.csv"))
-                       Raise(main.DataGridView1, "OnCellClick", New DataGridViewCellEventArgs(1, rowOf("first.csv")))
+                       main.DataGridView1.CurrentCell = main.DataGridView1(1, RowOf(main, "first.csv"))
+                       Raise(main.DataGridView1, "OnCellClick", New DataGridViewCellEventArgs(1, RowOf(main, "first.csv")))
                        Raise(main.DataGridView1, "OnKeyDown", New KeyEventArgs(Keys.F5))
-                       Assert.True(WaitFor(Function() rewritten(first)))
+                       Assert.True(WaitFor(Function() IsWrittenOfx(first)))
 
                        ' The selection moved to another row (as the arrow keys move it), then F5.
                        File.WriteAllText(first, "stale")
                        File.WriteAllText(second, "stale")
-                       main.DataGridView1.CurrentCell = main.DataGridView1(1, rowOf("second.csv"))
+                       main.DataGridView1.CurrentCell = main.DataGridView1(1, RowOf(main, "second.csv"))
                        Raise(main.DataGridView1, "OnKeyDown", New KeyEventArgs(Keys.F5))
-                       Assert.True(WaitFor(Function() rewritten(second)))
+                       Assert.True(WaitFor(Function() IsWrittenOfx(second)))
                        Assert.Equal("stale", File.ReadAllText(first))
                        main.Close()
                    End Sub)

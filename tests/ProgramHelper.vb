@@ -134,4 +134,14 @@ Module ProgramHelper
         Return Nothing
     End Function
 
+    ''' <summary>The grid row of a file name.</summary>
+    Public Function RowOf(ByVal main As Form1, ByVal fileName As String) As Integer
+        Return Enumerable.Range(0, main.DataGridView1.RowCount).First(Function(r) CStr(main.DataGridView1(1, r).Value) = fileName)
+    End Function
+
+    ''' <summary>Whether the OFX file is there, written as version 102.</summary>
+    Public Function IsWrittenOfx(ByVal ofx As String) As Boolean
+        Return File.Exists(ofx) AndAlso File.ReadAllText(ofx).StartsWith("OFXHEADER:100")
+    End Function
+
 End Module
