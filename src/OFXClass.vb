@@ -14,7 +14,7 @@ Public Class OFXClass
 
     ''' <summary>
     ''' nDetails: (0) OFX path, (1) CHECKING, SAVINGS or CREDITCARD, (2) account name or id,
-    ''' (3) ledger balance, (4) today as yyyyMMdd, (5) first row's date, (6) last row's date,
+    ''' (3) ledger balance, (4) today as yyyyMMdd, (5) first row's date, (6) last row's date (today's without rows),
     ''' (7) the DataTable of rows (DATE, FITID, MEMO, DETAILS, TRNTYPE, AMOUNT).
     ''' </summary>
     Public Sub WriteOFXStart(ByVal nDetails As List(Of Object))

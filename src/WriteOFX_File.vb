@@ -26,6 +26,8 @@ Public Class WriteOFX_File
             Dim gstate As New WriteState
             gstate.gResult = "UP," & x(0).Split(Path.DirectorySeparatorChar).Last
             worker.ReportProgress(0, gstate)
+            ' The later report gets a state of its own: ReportProgress hands this one on asynchronously.
+            gstate = New WriteState
             Dim tTable As DataTable = GetTools()
             Dim nRow As DataRow = Nothing
             Dim kF() As String = Nothing
@@ -169,8 +171,9 @@ Public Class WriteOFX_File
                 nDetails.Add(x(1).ToString)
                 nDetails.Add(x(3).ToString)
                 nDetails.Add(Format(Date.Today, "yyyyMMdd"))
-                nDetails.Add(tTable.Rows(0).Item(0).ToString)
-                nDetails.Add(tTable.Rows(tTable.Rows.Count - 1).Item(0).ToString)
+                ' A statement with no rows yet spans the day it is written.
+                nDetails.Add(If(tTable.Rows.Count > 0, tTable.Rows(0).Item(0).ToString, nDetails(4)))
+                nDetails.Add(If(tTable.Rows.Count > 0, tTable.Rows(tTable.Rows.Count - 1).Item(0).ToString, nDetails(4)))
                 nDetails.Add(tTable)
 
                 Dim ofx As New OFXClass

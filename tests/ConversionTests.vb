@@ -49,6 +49,12 @@ Public Class ConversionTests
         Assert.Equal("COUNCIL TAX LONDON BOROUGH OF SO", Values(ofx, "NAME")(1))
         Assert.Equal("Direct debit", Values(ofx, "MEMO")(1))
         Assert.DoesNotContain("</TRNAMT>", ofx)
+
+        ' A statement with no transactions yet: its balance, and the day it is written as its range.
+        Dim noRows As String = Convert(String.Join(vbCrLf, CurrentAccountCsv.Split({vbCrLf}, StringSplitOptions.None).Take(5)))
+        Assert.Equal({"1234.56"}, Values(noRows, "BALAMT"))
+        Assert.Equal({Format(Today, "yyyyMMdd")}, Values(noRows, "DTEND"))
+        Assert.DoesNotContain("<STMTTRN>", noRows)
     End Sub
 
     <Fact>
