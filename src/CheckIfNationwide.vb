@@ -145,15 +145,17 @@ Public Class CheckIfNationwide
                                                 End Select
                                             End If
                                         End While
-                                        Exit While
+                                        ' Without an Account Balance line, the file is reported "ER" below.
+                                        If sFound Then Exit While
                                     End If
                                 Catch ex As Exception
                                 End Try
 
                                 ' Only the first non-blank line is tested against the three
-                                ' formats. If none matches, the file is reported as "ER" with just
-                                ' its path.
+                                ' formats. If none matches, or its balance line is missing, the
+                                ' file is reported as "ER" with just its path.
                                 If sFound = False Then
+                                    ofxTransactions.Clear()
                                     ofxTransactions.Add(_file)
 
                                     state.aResult = ofxTransactions.ToArray
