@@ -104,6 +104,10 @@ Public Class Form1
 
         Catch ex As Exception
 
+            ' A check still running: Timer1 checks the files once it is done.
+            Timer1.Start()
+            TMString.AddRange(Files)
+
         End Try
     End Sub
 
@@ -433,7 +437,8 @@ Public Class Form1
 
         Dim senderGrid = DirectCast(sender, DataGridView)
 
-        If e.Button = MouseButtons.Right Then
+        ' The column header (row -1) has no menu.
+        If e.Button = MouseButtons.Right AndAlso e.RowIndex >= 0 Then
 
             senderGrid.ClearSelection()
             senderGrid.Rows(e.RowIndex).Selected = True
@@ -449,6 +454,9 @@ Public Class Form1
     End Sub
 
     Private Sub DataGridView1_CellMouseDoubleClick(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseDoubleClick
+
+        ' The column header (row -1) has no file.
+        If e.RowIndex < 0 Then Exit Sub
 
         GIndex.Clear()
         GIndex.Add(e.RowIndex)
@@ -650,7 +658,16 @@ Public Class Form1
         DataGridView1.Refresh()
         Dim numX As New WriteOFX_File
         numX.kList = e.Result
-        WriteWorker.RunWorkerAsync(numX)
+        ' A write still running takes these files when it is done.
+        If WriteWorker.IsBusy Then WriteQueue.Enqueue(numX) Else WriteWorker.RunWorkerAsync(numX)
+
+    End Sub
+
+    Private WriteQueue As New Queue(Of WriteOFX_File)
+
+    Private Sub WriteWorker_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles WriteWorker.RunWorkerCompleted
+
+        If WriteQueue.Count > 0 Then WriteWorker.RunWorkerAsync(WriteQueue.Dequeue)
 
     End Sub
 
@@ -864,6 +881,9 @@ Public Class Form1
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
 
+        ' A check still running: the next tick tries again.
+        If CheckWorker.IsBusy Then Exit Sub
+
         Dim ChkF As New CheckIfNationwide
         ChkF.SourceFile = TMString.ToArray
         CheckWorker.RunWorkerAsync(ChkF)
@@ -883,7 +903,18 @@ Public Class Form1
         GC.WaitForPendingFinalizers()
         Dim cfi As New CheckIfNationwide
         cfi.SourceFile = wlist.ToArray
-        Me.CheckWorker.RunWorkerAsync(cfi)
+
+        Try
+
+            Me.CheckWorker.RunWorkerAsync(cfi)
+
+        Catch ex As Exception
+
+            ' A check still running: Timer1 checks the file once it is done.
+            Timer1.Start()
+            TMString.AddRange(wlist)
+
+        End Try
 
         Return True
 
@@ -1111,6 +1142,14 @@ Public Class Form1
     End Sub
 
     Public Sub DownloadComplete(sender As Object, e As ComponentModel.AsyncCompletedEventArgs)
+
+        ' A failed or cut download is no installer.
+        If e.Error IsNot Nothing OrElse e.Cancelled Then
+
+            Label3.Text = "Error updating. Connect to internet and F9 for manual update."
+            Exit Sub
+
+        End If
 
         Label3.Text = String.Empty
         My.Settings.ckUpdate = Date.Today.ToOADate

@@ -37,6 +37,39 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub CsvDroppedOrReWrittenWhileAWorkerIsBusyIsWrittenWhenItIsFree()
+        Dim folder As String = NewFolder()
+        File.WriteAllText(Path.Combine(folder, "current.csv"), CurrentAccountCsv)
+        FreshStart(folder)
+        Dim ofx As Func(Of String, String) = Function(name) Path.Combine(folder, "OFX Files", name.ToUpper.Replace(".CSV", ".OFX"))
+
+        OnUiThread(Sub()
+                       Dim main As Form1 = StartProgram()
+                       Using checkGate As New Threading.ManualResetEventSlim, writeGate As New Threading.ManualResetEventSlim
+                           ' Each worker stays busy after its own work until its gate opens.
+                           AddHandler main.CheckWorker.DoWork, Sub() checkGate.Wait()
+                           AddHandler main.WriteWorker.DoWork, Sub() writeGate.Wait()
+
+                           ' While a check runs: a second file dropped, a row re-written, and a tick of Timer1 (4 s).
+                           File.WriteAllText(Path.Combine(folder, "first.csv"), CurrentAccountCsv)
+                           Assert.True(WaitFor(Function() Status(main, "first.csv") = "Updating. Please wait ..."))
+                           File.WriteAllText(Path.Combine(folder, "second.csv"), CurrentAccountCsv)
+                           Assert.True(WaitFor(Function() Status(main, "second.csv") IsNot Nothing))
+                           Raise(main.DataGridView1, "OnCellMouseDoubleClick", New DataGridViewCellMouseEventArgs(1, RowOf(main, "current.csv"), 5, 5, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)))
+                           WaitFor(Function() False, 5)
+                           checkGate.Set()
+
+                           ' While the first file's write runs, the timer's check of the others ends.
+                           Assert.True(WaitFor(Function() IsWrittenOfx(ofx("first.csv"))))
+                           Assert.True(WaitFor(Function() Status(main, "second.csv") = "Updating. Please wait ..." AndAlso Not main.CheckWorker.IsBusy))
+                           writeGate.Set()
+                           Assert.True(WaitFor(Function() IsWrittenOfx(ofx("second.csv")) AndAlso IsWrittenOfx(ofx("current.csv"))))
+                       End Using
+                       main.Close()
+                   End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ReWriteFromTheRowsMenuWritesTheOfxAgain()
         Dim folder As String = NewFolder()
         File.WriteAllText(Path.Combine(folder, "current.csv"), CurrentAccountCsv)
