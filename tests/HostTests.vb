@@ -29,6 +29,14 @@ Public Class HostTests
         FreshStart(NewFolder())
         Try
             OnUiThread(Sub()
+                           ' The site's stand-in listens before the program asks it.
+                           Assert.True(WaitFor(Function()
+                                                   Try
+                                                       Return New Net.WebClient().DownloadString("http://vendor.example/Downloads/Versions.txt") <> ""
+                                                   Catch ex As Net.WebException
+                                                       Return False
+                                                   End Try
+                                               End Function))
                            Dim main As Form1 = StartProgram()
                            Raise(main, "OnKeyDown", New KeyEventArgs(Keys.F9))
                            Assert.True(WaitFor(Function() main.Label3.Text = "No Updates available."), main.Label3.Text)
