@@ -5,14 +5,11 @@ Imports System.Security.Permissions
 
 Public Class WorkerUser
     Public fileName, fileStatus As String
-    Public fileSize As Integer
+    Public fileID As Integer
 
-    ''' <summary>
-    ''' The second argument is stored in fileSize.
-    ''' </summary>
     Public Sub New(ByVal fName As String, ByVal fID As Integer, ByVal fStatus As String)
         fileName = fName
-        fileSize = fID
+        fileID = fID
         fileStatus = fStatus
     End Sub
 End Class
@@ -20,7 +17,7 @@ End Class
 <PermissionSetAttribute(SecurityAction.Demand, Name:="FullTrust")> _
 Public Class CheckIfNationwide
     Public SourceFile As System.Array
-    Public jList As New Stack(Of List(Of String))
+    Public Statements As New Stack(Of List(Of String))
 
     ''' <summary>
     ''' For each path in SourceFile ending in ".csv" (any case), reads until the first non-blank
@@ -32,7 +29,7 @@ Public Class CheckIfNationwide
         worker.WorkerReportsProgress = True
 
         ' Cleared so that a second run on the same instance returns only this run's files.
-        jList.Clear()
+        Statements.Clear()
 
         For Each _file As String In SourceFile
             ' One state per file: ReportProgress hands it on asynchronously.
@@ -49,9 +46,9 @@ Public Class CheckIfNationwide
                         MyReader.SetDelimiters(",")
                         MyReader.HasFieldsEnclosedInQuotes = True
 
-                        While Not (MyReader).EndOfData
-                            currentLine = (MyReader).ReadLine
-                            If currentLine = "" Or True = False Then
+                        While Not MyReader.EndOfData
+                            currentLine = MyReader.ReadLine
+                            If currentLine = "" Then
 
                             Else
                                 Try
@@ -72,10 +69,10 @@ Public Class CheckIfNationwide
                                         ' is swallowed below, and the file goes on to the other
                                         ' checks.
                                         Do
-                                            currentLine = (MyReader).ReadLine
+                                            currentLine = MyReader.ReadLine
                                         Loop Until (Not String.IsNullOrEmpty(currentLine.Trim) AndAlso Split(currentLine, ":").First.ToLower.Contains("account balance"))
                                         ofxTransactions.Add(Form1.StripOutCharType(currentLine.Split(":")(1), False, ",,.,-", "$,£"))
-                                        jList.Push(ofxTransactions)
+                                        Statements.Push(ofxTransactions)
 
                                         state.aResult = ofxTransactions.ToArray
                                         state.iResult = "OK"
@@ -91,14 +88,14 @@ Public Class CheckIfNationwide
                                 Try
                                     ' With fewer than seven fields, the index throws and this
                                     ' format is skipped.
-                                    If currentLine.Split(",")(6).ToString = "Account Balance" AndAlso currentLine.Split(",").Count = 8 Then
+                                    If currentLine.Split(",")(6) = "Account Balance" AndAlso currentLine.Split(",").Count = 8 Then
                                         ofxTransactions.Add(_file)
                                         ' For example, a CCDigits of "1234" gives "*****1234". An
                                         ' empty setting gives "*****9999".
-                                        ofxTransactions.Add(If(My.Settings.CCDigits.ToString <> "" Or True = False, "*****" + My.Settings.CCDigits.ToString, "*****9999"))
+                                        ofxTransactions.Add(If(My.Settings.CCDigits <> "", "*****" + My.Settings.CCDigits, "*****9999"))
                                         ofxTransactions.Add("CREDITCARD")
                                         ofxTransactions.Add(Form1.StripOutCharType(currentLine.Split(",").Last, False, ",,.,-", "$,£"))
-                                        jList.Push(ofxTransactions)
+                                        Statements.Push(ofxTransactions)
 
                                         state.aResult = ofxTransactions.ToArray
                                         state.iResult = "OK"
@@ -113,13 +110,13 @@ Public Class CheckIfNationwide
 
                                 Try
                                     If currentLine.Trim(" ") = "Full Statement" Then
-                                        While Not (MyReader).EndOfData
-                                            Dim secondLine As String = (MyReader).ReadLine
+                                        While Not MyReader.EndOfData
+                                            Dim secondLine As String = MyReader.ReadLine
 
-                                            If secondLine = "" Or True = False Then
+                                            If secondLine = "" Then
 
                                             ElseIf secondLine.Split(":").First.Contains("Account") Then
-                                                Select Case secondLine.Split(":")(0).ToString.Trim.Replace(ControlChars.Quote, String.Empty)
+                                                Select Case secondLine.Split(":")(0).Trim.Replace(ControlChars.Quote, String.Empty)
                                                     Case "Account"
                                                         ofxTransactions.Add(_file)
                                                         ofxTransactions.Add(secondLine.Split(":").Last)
@@ -128,7 +125,7 @@ Public Class CheckIfNationwide
                                                         ' The list is pushed before the balance is added.
                                                         ' The stack holds a reference to the same list, so
                                                         ' the pushed entry still ends with the balance.
-                                                        jList.Push(ofxTransactions)
+                                                        Statements.Push(ofxTransactions)
 
                                                         ofxTransactions.Add(Form1.StripOutCharType(secondLine.Split(":").Last, False, ",,.,-", "$,£"))
 
@@ -189,7 +186,7 @@ Public Class CheckIfNationwide
             End If
         Next
 
-        e.Result = jList
+        e.Result = Statements
     End Sub
 
     ''' <summary>
