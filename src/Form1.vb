@@ -657,7 +657,7 @@ Public Class Form1
 
         DataGridView1.Refresh()
         Dim numX As New WriteOFX_File
-        numX.kList = e.Result
+        numX.Statements = e.Result
         ' A write still running takes these files when it is done.
         If WriteWorker.IsBusy Then WriteQueue.Enqueue(numX) Else WriteWorker.RunWorkerAsync(numX)
 

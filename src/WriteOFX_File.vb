@@ -12,7 +12,7 @@ Imports System.Management
 <PermissionSet(SecurityAction.Demand, Name:="FullTrust")>
 Public Class WriteOFX_File
 
-    Public kList As New Stack(Of List(Of String))
+    Public Statements As New Stack(Of List(Of String))
     Private Shared ReadOnly Entities As New List(Of String)(New String() {"""", "&", "'", "<", ">"})
     Public Class WriteState
         Public gResult As String
@@ -22,36 +22,36 @@ Public Class WriteOFX_File
     Public Sub WriteNBS(ByVal worker As System.ComponentModel.BackgroundWorker, ByVal e As System.ComponentModel.DoWorkEventArgs)
         worker.WorkerReportsProgress = True
 
-        For Each x As List(Of String) In kList
+        For Each x As List(Of String) In Statements
             Dim gstate As New WriteState
             gstate.gResult = "UP," & x(0).Split(Path.DirectorySeparatorChar).Last
             worker.ReportProgress(0, gstate)
             ' The later report gets a state of its own: ReportProgress hands this one on asynchronously.
             gstate = New WriteState
-            Dim tTable As DataTable = GetTools()
+            Dim tTable As DataTable = NewTransactionTable()
             Dim nRow As DataRow = Nothing
-            Dim kF() As String = Nothing
+            Dim fields() As String = Nothing
             Dim fList As New Dictionary(Of String, Integer)
             Dim rList As New Dictionary(Of Integer, Integer)
 
-            Using rFile As New TextFieldParser(x(0).ToString())
+            Using rFile As New TextFieldParser(x(0))
                 rFile.HasFieldsEnclosedInQuotes = True
                 rFile.Delimiters = New String() {","}
 
 
-                Select Case x(2).ToString()
+                Select Case x(2)
                     Case "CHECKING"
                         While rFile.EndOfData = False
-                            kF = rFile.ReadFields
-                            If kF(0).ToString.Trim.Replace("""", String.Empty) = "Date" Then
+                            fields = rFile.ReadFields
+                            If fields(0).Trim.Replace("""", String.Empty) = "Date" Then
 
                                 Dim checkCard() As String = New String() {"Date", "Transactions", "Location", "Paid out", "Paid in"}
 
                                 Dim checkCard2() As String = New String() {"Date", "Transaction type", "Description", "Paid out", "Paid in", "Balance"}
-                                If kF.Intersect(checkCard).Count = 5 Then
+                                If fields.Intersect(checkCard).Count = 5 Then
                                     x(2) = "CREDITCARD"
                                     fList = New Dictionary(Of String, Integer) From {{"Date", 0}, {"Details", 1}, {"MEMO", 2}, {"Amount (Credit)", 4}, {"Amount (Debit)", 3}}
-                                ElseIf kF.Intersect(checkCard2).Count = 6 Then
+                                ElseIf fields.Intersect(checkCard2).Count = 6 Then
                                     fList = New Dictionary(Of String, Integer) From {{"Date", 0}, {"MEMO", 1}, {"Details", 2}, {"Amount (Debit)", 3}, {"Amount (Credit)", 4}}
                                 Else
                                     fList = New Dictionary(Of String, Integer) From {{"Date", 0}, {"Details", 1}, {"Amount (Debit)", 2}, {"Amount (Credit)", 3}}
@@ -66,65 +66,64 @@ Public Class WriteOFX_File
                         fList = New Dictionary(Of String, Integer) From {{"Date", 0}, {"Details", 1}, {"MEMO", 2}, {"Amount (Credit)", 4}, {"Amount (Debit)", 3}}
                 End Select
 
-                Dim f As Integer = 1
                 While rFile.EndOfData = False
                     Dim sXFER As String = String.Empty
-                    kF = rFile.ReadFields
-                    If (kF(0) = "") Or Not IsDate(kF(0)) Then
+                    fields = rFile.ReadFields
+                    If (fields(0) = "") Or Not IsDate(fields(0)) Then
                         Continue While
                     Else
                         nRow = tTable.NewRow
                     End If
 
                     For Each item As KeyValuePair(Of String, Integer) In fList
-                        Select Case item.Key.ToString
+                        Select Case item.Key
                             Case "Date"
-                                Dim tDate As String = Format(CDate(kF(item.Value)), "yyyyMMdd")
+                                Dim tDate As String = Format(CDate(fields(item.Value)), "yyyyMMdd")
                                 nRow("DATE") = tDate
 
                                 Dim iFitid As Integer = 0
                                 If rList.ContainsKey(tDate) Then
                                     rList.TryGetValue(tDate, iFitid)
                                     rList(tDate) = iFitid + 1
-                                    nRow("FITID") = Format(CDate(kF(item.Value)), "yyyyMMdd") & (iFitid + 1).ToString("D3")
+                                    nRow("FITID") = tDate & (iFitid + 1).ToString("D3")
                                 Else
                                     rList.Add(tDate, 1)
-                                    nRow("FITID") = Format(CDate(kF(item.Value)), "yyyyMMdd") & (1).ToString("D3")
+                                    nRow("FITID") = tDate & (1).ToString("D3")
                                 End If
                             Case "Details"
-                                nRow("DETAILS") = cXML(kF(item.Value))
+                                nRow("DETAILS") = cXML(fields(item.Value))
                                 If String.IsNullOrEmpty(nRow("MEMO").ToString.Trim) Then
-                                    nRow("MEMO") = cXML(kF(item.Value).ToString.Trim)
+                                    nRow("MEMO") = cXML(fields(item.Value).Trim)
                                 End If
                             Case "MEMO"
-                                If Not String.IsNullOrEmpty(kF(item.Value).ToString.Trim) Then
-                                    nRow("MEMO") = cXML(kF(item.Value).ToString.Trim)
+                                If Not String.IsNullOrEmpty(fields(item.Value).Trim) Then
+                                    nRow("MEMO") = cXML(fields(item.Value).Trim)
                                 End If
                                 Select Case True
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).StartsWith("transfer")
+                                    Case cXML(fields(item.Value).ToLower.Trim).StartsWith("transfer")
                                         sXFER = "XFER"
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).StartsWith("direct debit")
+                                    Case cXML(fields(item.Value).ToLower.Trim).StartsWith("direct debit")
                                         sXFER = "DIRECTDEBIT"
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).StartsWith("bank credit")
+                                    Case cXML(fields(item.Value).ToLower.Trim).StartsWith("bank credit")
                                         sXFER = "DIRECTDEP"
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).StartsWith("interest")
+                                    Case cXML(fields(item.Value).ToLower.Trim).StartsWith("interest")
                                         sXFER = "INT"
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).StartsWith("cash machine wdl")
+                                    Case cXML(fields(item.Value).ToLower.Trim).StartsWith("cash machine wdl")
                                         sXFER = "ATM"
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).StartsWith("visa cash")
+                                    Case cXML(fields(item.Value).ToLower.Trim).StartsWith("visa cash")
                                         sXFER = "ATM"
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).StartsWith("visa")
+                                    Case cXML(fields(item.Value).ToLower.Trim).StartsWith("visa")
                                         sXFER = "POS"
-                                    Case kF(item.Value).ToString.Trim.Contains("fee")
+                                    Case fields(item.Value).Trim.Contains("fee")
                                         sXFER = "FEE"
-                                    Case {"Non-UK commission fee", "Non-UK cash wdl fee"}.Contains(kF(item.Value).ToString.Trim)
+                                    Case {"Non-UK commission fee", "Non-UK cash wdl fee"}.Contains(fields(item.Value).Trim)
                                         sXFER = "FEE"
-                                    Case cXML(kF(item.Value).ToString.ToLower.Trim).Equals("cheque")
+                                    Case cXML(fields(item.Value).ToLower.Trim).Equals("cheque")
                                         sXFER = "CHECK"
                                 End Select
                             Case "Amount (Credit)"
                                 Try
-                                    Dim tVal As String = StripOutCharType(kF(item.Value))
+                                    Dim tVal As String = StripOutCharType(fields(item.Value))
                                     If tVal = "" Then Continue For
                                     nRow("TRNTYPE") = If(String.IsNullOrEmpty(sXFER), "CREDIT", sXFER)
                                     tVal = FormatNumber(Decimal.Parse(tVal), 2, TriState.False, TriState.False, TriState.False)
@@ -133,7 +132,7 @@ Public Class WriteOFX_File
                                 End Try
                             Case "Amount (Debit)"
                                 Try
-                                    Dim tVal As String = StripOutCharType(kF(item.Value))
+                                    Dim tVal As String = StripOutCharType(fields(item.Value))
                                     If tVal = "" Then Continue For
                                     nRow("TRNTYPE") = If(String.IsNullOrEmpty(sXFER), "DEBIT", sXFER)
                                     tVal = FormatNumber(Decimal.Parse(tVal), 2, TriState.False, TriState.False, TriState.False)
@@ -144,7 +143,6 @@ Public Class WriteOFX_File
                         End Select
                     Next
 
-                    f = f + 1
                     If IsDBNull(nRow("AMOUNT")) Then
                         nRow("AMOUNT") = 0.00
                         nRow("TRNTYPE") = "DEBIT"
@@ -155,21 +153,21 @@ Public Class WriteOFX_File
 
             End Using
 
-            Dim dirString As String = x(0).ToString.Replace(x(0).Split(Path.DirectorySeparatorChar).Last(), "OFX Files")
+            Dim dirString As String = x(0).Replace(x(0).Split(Path.DirectorySeparatorChar).Last(), "OFX Files")
             If Not Directory.Exists(dirString) Then
                 Directory.CreateDirectory(dirString)
             End If
 
-            Dim fName As String = x(0).ToString.Replace(x(0).Split(Path.DirectorySeparatorChar).Last(), "OFX Files\") & x(0).ToUpper.Split(Path.DirectorySeparatorChar).Last.Replace(".CSV", ".OFX")
+            Dim fName As String = x(0).Replace(x(0).Split(Path.DirectorySeparatorChar).Last(), "OFX Files\") & x(0).ToUpper.Split(Path.DirectorySeparatorChar).Last.Replace(".CSV", ".OFX")
             If File.Exists(fName) Then
                 gstate.gResult = "EX," & x(0).Split(Path.DirectorySeparatorChar).Last
                 worker.ReportProgress(0, gstate)
             Else
                 Dim nDetails As New List(Of Object)
                 nDetails.Add(fName)
-                nDetails.Add(x(2).ToString)
-                nDetails.Add(x(1).ToString)
-                nDetails.Add(x(3).ToString)
+                nDetails.Add(x(2))
+                nDetails.Add(x(1))
+                nDetails.Add(x(3))
                 nDetails.Add(Format(Date.Today, "yyyyMMdd"))
                 ' A statement with no rows yet spans the day it is written.
                 nDetails.Add(If(tTable.Rows.Count > 0, tTable.Rows(0).Item(0).ToString, nDetails(4)))
@@ -199,7 +197,7 @@ Public Class WriteOFX_File
         End If
 
         For Each c As Char In Content
-            If Not [Entities].Contains(c) Then
+            If Not Entities.Contains(c) Then
                 If (c = CType(vbTab, Char)) OrElse (c = CType(vbLf, Char)) OrElse (c = CType(vbCr, Char)) OrElse
                         ((c >= " "c) AndAlso (AscW(c) <= &HD7FF)) OrElse
                         ((AscW(c) >= &HE000) AndAlso (AscW(c) <= &HFFFD)) OrElse
@@ -233,12 +231,12 @@ Public Class WriteOFX_File
         StripOutCharType = Result
     End Function
 
-    Public Function GetTools() As DataTable
+    Public Function NewTransactionTable() As DataTable
         Dim tTable As New DataTable
-        Dim fID As New DataColumn
-        fId.ColumnName = "DATE"
+        Dim fDate As New DataColumn
+        fDate.ColumnName = "DATE"
         Dim fFitId As New DataColumn
-        fFitid.ColumnName = "FITID"
+        fFitId.ColumnName = "FITID"
         Dim fMemo As New DataColumn
         fMemo.ColumnName = "MEMO"
         Dim fDetails As New DataColumn
@@ -247,7 +245,7 @@ Public Class WriteOFX_File
         fTrnType.ColumnName = "TRNTYPE"
         Dim fAmount As New DataColumn
         fAmount.ColumnName = "AMOUNT"
-        tTable.Columns.AddRange({fId, fFitid, fMemo, fDetails, fTrnType, fAmount})
+        tTable.Columns.AddRange({fDate, fFitId, fMemo, fDetails, fTrnType, fAmount})
         Return tTable
     End Function
 End Class

@@ -15,7 +15,7 @@ Public Class ConversionTests
         OnUiThread(Sub()
                        Dim checkWorker As New BackgroundWorker, writeWorker As New BackgroundWorker, written As RunWorkerCompletedEventArgs = Nothing
                        AddHandler checkWorker.DoWork, Sub(sender, e) DirectCast(e.Argument, CheckIfNationwide).IsNationwide(sender, e)
-                       AddHandler checkWorker.RunWorkerCompleted, Sub(sender, e) writeWorker.RunWorkerAsync(New WriteOFX_File With {.kList = e.Result})
+                       AddHandler checkWorker.RunWorkerCompleted, Sub(sender, e) writeWorker.RunWorkerAsync(New WriteOFX_File With {.Statements = e.Result})
                        AddHandler writeWorker.DoWork, Sub(sender, e) DirectCast(e.Argument, WriteOFX_File).WriteNBS(sender, e)
                        AddHandler writeWorker.RunWorkerCompleted, Sub(sender, e) written = e
                        checkWorker.RunWorkerAsync(New CheckIfNationwide With {.SourceFile = {csvPath}})
