@@ -72,17 +72,15 @@ Public Class Form1
 
     Public Sub ParallelFileList_Ready(sender As Object, Files As Object)
 
-        sender = DirectCast(sender, ParallelFileList)
-        Files = DirectCast(Files, List(Of String))
         StatusGrid.Tables(0).Clear()
 
-        For Each fly As String In Files
+        For Each filePath As String In Files
 
-            If fly.EndsWith(".csv") Then
+            If filePath.EndsWith(".csv") Then
 
                 Dim pRow As DataRow = StatusGrid.Tables(0).NewRow
-                pRow(0) = fly.Split(Path.DirectorySeparatorChar).Last
-                pRow(1) = FileDateTime(fly)
+                pRow(0) = filePath.Split(Path.DirectorySeparatorChar).Last
+                pRow(1) = FileDateTime(filePath)
                 pRow(2) = "Checking CSV file .... "
                 StatusGrid.Tables(0).Rows.Add(pRow)
 
@@ -98,9 +96,9 @@ Public Class Form1
 
         Try
 
-            Dim numX As New CheckIfNationwide
-            numX.SourceFile = Files.ToArray
-            CheckWorker.RunWorkerAsync(numX)
+            Dim check As New CheckIfNationwide
+            check.SourceFile = Files.ToArray
+            CheckWorker.RunWorkerAsync(check)
 
         Catch ex As Exception
 
@@ -226,11 +224,11 @@ Public Class Form1
 
         If File.Exists(HomeDir & "\NationwideUpdate.exe") = True Then
 
-            File.Delete((HomeDir & "\NationwideUpdate.exe"))
+            File.Delete(HomeDir & "\NationwideUpdate.exe")
 
         End If
 
-        If My.Settings.ckUpdate.ToString = "0" OrElse Date.Today.ToOADate - CInt(My.Settings.ckUpdate.ToString) > 15 Then ' every 15 days
+        If My.Settings.ckUpdate = "0" OrElse Date.Today.ToOADate - CInt(My.Settings.ckUpdate) > 15 Then ' every 15 days
 
             If My.Computer.Network.IsAvailable Then
 
@@ -335,10 +333,9 @@ Public Class Form1
     Public Function GIsDate(anyString As String) As String
 
         Dim IsdateX As String
-        Dim dfLocale As String = CultureInfo.CurrentCulture.IetfLanguageTag.ToString
+        Dim dfLocale As String = CultureInfo.CurrentCulture.IetfLanguageTag
         Dim dfukLocale As New CultureInfo("en-GB")
         Dim dfusLocale As New CultureInfo("en-US")
-        Dim dummyDate As New Date
         Dim testDate As Double = 0.0
         If anyString.Length > 0 Then
 
@@ -382,7 +379,7 @@ Public Class Form1
         Return CultureInfo.CurrentUICulture.NumberFormat.NumberDecimalSeparator.ToCharArray()(0)
     End Function
 
-    Public Function RegExpReplace(ByRef Str_Renamed As String) As String
+    Public Function RegExpReplace(ByRef text As String) As String
 
         'The regex matches all characters outside the allowed set
         RegExpReplace = "[^A-Za-z 0-9 \.,\?'""!@#\$%\^&\*\(\)-_=\+;:<>\/\\\|\}\{\[\]`~]*"
@@ -391,7 +388,7 @@ Public Class Form1
         Dim regexObj As New Regex(RegExpReplace)
 
         'Strip all special characters where matches occur
-        Return regexObj.Replace(Str_Renamed, "")
+        Return regexObj.Replace(text, "")
 
     End Function
 
@@ -517,7 +514,7 @@ Public Class Form1
 
             Dim ProgramPathName As String
 
-            ProgramPathName = My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName.ToString & ".exe" & " /min"
+            ProgramPathName = My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".exe" & " /min"
             Dim MyKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
             MyKey.SetValue("NOFXConveter", ProgramPathName)
             Return True
@@ -656,10 +653,10 @@ Public Class Form1
         Next
 
         DataGridView1.Refresh()
-        Dim numX As New WriteOFX_File
-        numX.Statements = e.Result
+        Dim write As New WriteOFX_File
+        write.Statements = e.Result
         ' A write still running takes these files when it is done.
-        If WriteWorker.IsBusy Then WriteQueue.Enqueue(numX) Else WriteWorker.RunWorkerAsync(numX)
+        If WriteWorker.IsBusy Then WriteQueue.Enqueue(write) Else WriteWorker.RunWorkerAsync(write)
 
     End Sub
 
@@ -730,7 +727,7 @@ Public Class Form1
 
                         DataGridView1.Rows(row).DefaultCellStyle.BackColor = Color.LightGreen
                         DataGridView1.Rows(row).DefaultCellStyle.SelectionBackColor = Color.DarkGreen
-                        DataGridView1(3, row).Value = "OFX file written on " & System.IO.File.GetLastWriteTime(My.Settings.MonPath & "\OFX Files\" & CStr(state.gResult.Split(",").Last.ToUpper.Replace(".CSV", ".OFX"))) & "."
+                        DataGridView1(3, row).Value = "OFX file written on " & System.IO.File.GetLastWriteTime(My.Settings.MonPath & "\OFX Files\" & state.gResult.Split(",").Last.ToUpper.Replace(".CSV", ".OFX")) & "."
                         Dim cell As DataGridViewImageCell = DataGridView1(0, row)
                         cell.Value = My.Resources.NOFXConverter16
                         DataGridView1.InvalidateCell(0, row)
@@ -808,7 +805,7 @@ Public Class Form1
 
         If Not TextBox2.Text = "" Then
 
-            My.Settings.CCDigits = CStr(TextBox2.Text.ToString)
+            My.Settings.CCDigits = TextBox2.Text
 
         Else
 
@@ -824,7 +821,7 @@ Public Class Form1
 
         If myRadioButton.Checked Then
 
-            Select Case CStr(myRadioButton.Text)
+            Select Case myRadioButton.Text
 
                 Case "OFX Ver 102"
 
@@ -954,9 +951,9 @@ Public Class Form1
             Dim pthX() As String = My.Settings.MonPath.Split(Path.DirectorySeparatorChar)
             LinkLabel1.Text = pthX(0) & "\" & pthX(1) & If(pthX(1) = pthX.Last, "", "\ .... \" & pthX.Last)
 
-            FileSystemWatcher1.Path = My.Settings.MonPath.ToString
+            FileSystemWatcher1.Path = My.Settings.MonPath
 
-            Dim flst As New ParallelFileList(My.Settings.MonPath.ToString)
+            Dim flst As New ParallelFileList(My.Settings.MonPath)
             AddHandler flst.ListReady, AddressOf ParallelFileList_Ready
 
         ElseIf state.ValResult = CStr(False) Then
@@ -997,8 +994,8 @@ Public Class Form1
                 Dim pthX() As String = My.Settings.MonPath.Split(Path.DirectorySeparatorChar)
                 LinkLabel1.Text = pthX(0) & "\" & pthX(1) & If(pthX(1) = pthX.Last, "", "\ .... \" & pthX.Last)
 
-                FileSystemWatcher1.Path = My.Settings.MonPath.ToString
-                Dim flst As New ParallelFileList(My.Settings.MonPath.ToString)
+                FileSystemWatcher1.Path = My.Settings.MonPath
+                Dim flst As New ParallelFileList(My.Settings.MonPath)
                 AddHandler flst.ListReady, AddressOf ParallelFileList_Ready
 
             End If
@@ -1061,22 +1058,20 @@ Public Class Form1
 
         Try
 
-            Dim outx = e.Result
+            Dim versions As New Dictionary(Of String, String)
 
-            Dim hld As New Dictionary(Of String, String)
+            For Each line In e.Result.Split(vbNewLine)
 
-            For Each num In outx.Split(vbNewLine)
+                If Not String.IsNullOrEmpty(line.Trim) Then
 
-                If Not String.IsNullOrEmpty(num.Trim) Then
-
-                    Dim y = num.Split(",")
-                    hld.Add(y(0).Trim, y(1).Trim)
+                    Dim fields = line.Split(",")
+                    versions.Add(fields(0).Trim, fields(1).Trim)
 
                 End If
 
             Next
 
-            If hld.ContainsKey(My.Application.Info.ProductName.ToString) AndAlso New Version(hld(My.Application.Info.ProductName.ToString)) > My.Application.Info.Version Then
+            If versions.ContainsKey(My.Application.Info.ProductName) AndAlso New Version(versions(My.Application.Info.ProductName)) > My.Application.Info.Version Then
 
                 ' New version available
                 Label3.Text = String.Empty
@@ -1112,7 +1107,7 @@ Public Class Form1
             Try
 
                 Dim client As New WebClient()
-                Dim uri As New Uri("http://vendor.example/DownloadNOFXC.php?Upd=" & My.Computer.Name.ToString)
+                Dim uri As New Uri("http://vendor.example/DownloadNOFXC.php?Upd=" & My.Computer.Name)
                 client.DownloadFileAsync(uri, HomeDir & "\NationwideUpdate.exe")
                 AddHandler client.DownloadProgressChanged, AddressOf DownloadProgressCallback
                 AddHandler client.DownloadFileCompleted, AddressOf DownloadComplete
@@ -1175,7 +1170,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub timer2_Tick(sender As Object, e As EventArgs) Handles Timer2.Tick
+    Private Sub Timer2_Tick(sender As Object, e As EventArgs) Handles Timer2.Tick
 
         Select Case StatLabel
 
@@ -1195,7 +1190,7 @@ Public Class Form1
 
     Private Sub Label3_TextChanged(sender As System.Windows.Forms.Label, e As System.EventArgs) Handles Label3.TextChanged
 
-        Select Case sender.Text.ToString
+        Select Case sender.Text
 
             Case "Your trial period has ended."
 
@@ -1203,7 +1198,7 @@ Public Class Form1
 
             Case Else
 
-                If sender.Text.ToString.StartsWith("Trial Version.") OrElse sender.Text.ToString.StartsWith("Downloading update:") Then Exit Sub
+                If sender.Text.StartsWith("Trial Version.") OrElse sender.Text.StartsWith("Downloading update:") Then Exit Sub
 
         End Select
 
@@ -1215,7 +1210,7 @@ Public Class Form1
 
     Private Sub DataGridView1_KeyDown(sender As Object, e As KeyEventArgs) Handles DataGridView1.KeyDown
 
-        If e.KeyValue = 116 Then
+        If e.KeyCode = Keys.F5 Then
 
             ' F5 Pressed to Re-Write selected Row
             Dim scnt As Integer = DataGridView1.SelectedCells.Count
@@ -1226,7 +1221,7 @@ Public Class Form1
 
                 For num = 0 To scnt - 1
 
-                    GIndex.Add(DataGridView1.SelectedCells(num).RowIndex.ToString)
+                    GIndex.Add(DataGridView1.SelectedCells(num).RowIndex)
 
                 Next
 
